@@ -110,6 +110,13 @@ Namespace Services
                 Finally
                     _isConfigured = True
                 End Try
+                ' The native engine is started here, before System.Drawing loads the shared
+                ' libraries (GLib, fontconfig) that the engine also carries; started later, the
+                ' engine's type registration clashes with them and the process aborts.
+                Try
+                    MagickNET.Initialize()
+                Catch
+                End Try
             End SyncLock
         End Sub
 
