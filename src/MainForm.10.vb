@@ -100,7 +100,7 @@ Partial Public Class MainForm
         _operationCts = New CancellationTokenSource()
         SetMainProgressVisible(True, "ファイル名を元に戻しています...", 0)
 
-        Dim progress As New Progress(Of OperationProgressInfo)(AddressOf ApplyOperationProgress)
+        Dim progress As New Progress(Of OperationProgressInfo)(AddressOf UpdateOperationProgress)
 
         Try
             Dim result = Await _renameService.UndoLastAsync(_storage, _thumbnailService, progress, _operationCts.Token)

@@ -103,6 +103,15 @@ Partial Public Class MainForm
         SetStatusText("処理をキャンセルしています...")
     End Sub
 
+    ''' <summary>
+    ''' Moves the status-bar progress and caption while an operation reports progress.
+    ''' </summary>
+    Private Sub UpdateOperationProgress(info As OperationProgressInfo)
+        If info Is Nothing Then Return
+        SetMainProgressPercent(info.Percentage)
+        If Not String.IsNullOrEmpty(info.Message) Then SetStatusText(info.Message)
+    End Sub
+
     Private Sub SetMainProgressVisible(visible As Boolean, statusText As String, percent As Integer)
         SetStatusText(statusText)
         beiMainProgress.Visibility = If(visible, DevExpress.XtraBars.BarItemVisibility.Always, DevExpress.XtraBars.BarItemVisibility.Never)

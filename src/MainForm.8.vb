@@ -112,12 +112,13 @@ Partial Public Class MainForm
                                          Await _thumbnailConcurrencyGate.WaitAsync(ct).ConfigureAwait(False)
                                          Try
                                              Dim measured = ImageDimensions.Empty
-                                             Dim thumb = _thumbnailService.GetThumbnail(
+                                             Dim result = Await _thumbnailService.GetThumbnailAsync(
                                                  target.FilePath,
-                                                 target.FileType,
                                                  target.FileSizeBytes,
                                                  target.LastWriteTimeUtc,
-                                                 measured)
+                                                 ct).ConfigureAwait(False)
+                                             Dim thumb = If(result.Success, result.ImageData, Nothing)
+                                             measured = New ImageDimensions With {.Width = result.SourceWidth, .Height = result.SourceHeight}
 
                                              ' A thumbnail that finishes after cancellation is
                                              ' discarded rather than written into a list that may
@@ -138,7 +139,7 @@ Partial Public Class MainForm
                                                      target.Height = measured.Height
                                                  End If
 
-                                                 _thumbnailDirtyItems.Add(target)
+                                                 _dirtyThumbItems.Enqueue(target)
                                              End SyncLock
 
                                          Catch ex As Exception

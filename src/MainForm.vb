@@ -24,9 +24,6 @@ Imports Newtonsoft.Json.Linq
 Partial Public Class MainForm
     Inherits XtraForm
 
-    Private Const Dalrilin2Url As String = "https://vendor-site.example/"
-    Private Const LatestVersionUrl As String = "https://vendor-site.example/freesoft/"
-    Private Const OnlineManualUrl As String = "https://vendor-site.example/help/web-asset-vault.html"
     ''' <summary>
     ''' These strings are data-format names. Any code that writes or reads such data must use
     ''' exactly the same text, so renaming one breaks matching with the other side.
@@ -52,8 +49,8 @@ Partial Public Class MainForm
     ''' BindingList raises ListChanged for every Add and Remove. Bulk changes to a bound list send
     ''' one notification per item.
     ''' </summary>
-    Private _allFolderItems As List(Of AssetItem)
-    Private _displayedItems As BindingList(Of AssetItem)
+    Private _allFolderItems As New List(Of AssetItem)
+    Private _displayedItems As New BindingList(Of AssetItem)
     Private _activeTreeNode As FolderTreeNode
     Private _currentSelectedAsset As AssetItem
     ''' <summary>
@@ -74,7 +71,7 @@ Partial Public Class MainForm
     ''' ReadOnly fixes only the reference to the dictionary; entries can still be added, replaced
     ''' and removed at any time.
     ''' </summary>
-    Private ReadOnly _libraryRootProbes As Dictionary(Of String, LibraryRootProbe)
+    Private ReadOnly _libraryRootProbes As New Dictionary(Of String, LibraryRootProbe)(StringComparer.OrdinalIgnoreCase)
     ''' <summary>
     ''' Each suppression flag is a single Boolean, not a counter: if two nested scopes set the same
     ''' flag, the inner one clearing it ends suppression for the outer one too.
@@ -97,7 +94,13 @@ Partial Public Class MainForm
     ''' ConcurrentQueue lets worker threads enqueue while the UI thread dequeues, with no extra
     ''' lock. It does not drop duplicates, so one item can sit in the queue more than once.
     ''' </summary>
-    Private ReadOnly _dirtyThumbItems As ConcurrentQueue(Of AssetItem)
+    Private ReadOnly _dirtyThumbItems As New ConcurrentQueue(Of AssetItem)
+    ''' <summary>
+    ''' Bounds how many thumbnail loads of a folder run at once; the lock is shared by the workers
+    ''' and the UI flush.
+    ''' </summary>
+    Private ReadOnly _thumbnailConcurrencyGate As New SemaphoreSlim(Environment.ProcessorCount, Environment.ProcessorCount)
+    Private ReadOnly _thumbnailUiFlushLock As New Object()
     Private _sharedLoadingPlaceholder As Bitmap
     Private _sharedErrorPlaceholder As Bitmap
     ''' <summary>

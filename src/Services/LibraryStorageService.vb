@@ -156,6 +156,9 @@ Public Class LibraryStorageService
 
         Dim trimmed = pathValue.Trim()
 
+        ' On Unix-like systems (Mono) a rooted path such as "/home/a/Pictures" is fully qualified.
+        If Path.DirectorySeparatorChar = "/"c Then Return trimmed.StartsWith("/", StringComparison.Ordinal)
+
         ' UNC paths and paths starting with "//" count as qualified when anything follows the two
         ' slashes. Other paths need the form "X:\" or "X:/". This rejects drive-relative "C:foo"
         ' and rooted "\foo".
