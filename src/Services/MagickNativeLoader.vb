@@ -110,14 +110,33 @@ Namespace Services
                 Finally
                     _isConfigured = True
                 End Try
-                ' The native engine is started here, before System.Drawing loads the shared
-                ' libraries (GLib, fontconfig) that the engine also carries; started later, the
-                ' engine's type registration clashes with them and the process aborts.
-                Try
-                    MagickNET.Initialize()
-                Catch
-                End Try
+                ' Under Mono on Linux the engine is a .so beside the exe. It is opened here, before
+                ' Magick.NET loads it, with its own symbols first (RTLD_DEEPBIND): the engine carries
+                ' its own GLib and cairo, which must not mix with those System.Drawing has loaded.
+                If Environment.OSVersion.Platform = PlatformID.Unix Then
+                    TryOpenUnixNative()
+                End If
             End SyncLock
+        End Sub
+
+        <DllImport("libdl.so.2", CharSet:=CharSet.Ansi)>
+        Private Shared Function dlopen(fileName As String, flags As Integer) As IntPtr
+        End Function
+
+        Private Shared Sub TryOpenUnixNative()
+            Const RTLD_NOW As Integer = 2
+            Const RTLD_DEEPBIND As Integer = 8
+            Try
+                Dim archFolder = String.Empty
+                Dim ridFolder = String.Empty
+                Dim nativeFileName = String.Empty
+                GetNativeTarget(archFolder, ridFolder, nativeFileName)
+                Dim soPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "lib" & nativeFileName & ".so")
+                If File.Exists(soPath) Then
+                    dlopen(soPath, RTLD_NOW Or RTLD_DEEPBIND)
+                End If
+            Catch
+            End Try
         End Sub
 
         Private Shared Sub GetNativeTarget(ByRef archFolder As String, ByRef ridFolder As String, ByRef nativeFileName As String)

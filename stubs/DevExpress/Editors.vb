@@ -54,10 +54,15 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public Property Name As String = String.Empty
 
+        ''' <summary>True between BeginInit and EndInit: the editor raises no change events then.</summary>
+        Public ReadOnly Property IsLoading As Boolean
+
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+            _IsLoading = True
         End Sub
 
         Public Sub EndInit() Implements ISupportInitialize.EndInit
+            _IsLoading = False
         End Sub
     End Class
 
@@ -853,7 +858,7 @@ Namespace DevExpress.XtraEditors
         Protected Overrides Sub OnTextChanged(e As EventArgs)
             MyBase.OnTextChanged(e)
             UpdatePrompt()
-            RaiseEvent EditValueChanged(Me, EventArgs.Empty)
+            If Not Properties.IsLoading Then RaiseEvent EditValueChanged(Me, EventArgs.Empty)
         End Sub
 
         Protected Overrides Sub OnGotFocus(e As EventArgs)
@@ -901,6 +906,7 @@ Namespace DevExpress.XtraEditors
         End Property
 
         Protected Overrides Sub OnSelectedIndexChanged(e As EventArgs)
+            If Properties.IsLoading Then Return
             MyBase.OnSelectedIndexChanged(e)
             RaiseEvent EditValueChanged(Me, EventArgs.Empty)
         End Sub
@@ -931,6 +937,7 @@ Namespace DevExpress.XtraEditors
         End Property
 
         Protected Overrides Sub OnValueChanged(e As EventArgs)
+            If Properties.IsLoading Then Return
             MyBase.OnValueChanged(e)
             RaiseEvent EditValueChanged(Me, EventArgs.Empty)
         End Sub
@@ -957,6 +964,7 @@ Namespace DevExpress.XtraEditors
         End Property
 
         Protected Overrides Sub OnCheckedChanged(e As EventArgs)
+            If Properties.IsLoading Then Return
             MyBase.OnCheckedChanged(e)
             RaiseEvent EditValueChanged(Me, EventArgs.Empty)
         End Sub
@@ -1031,6 +1039,7 @@ Namespace DevExpress.XtraEditors
         End Property
 
         Protected Overrides Sub OnValueChanged(e As EventArgs)
+            If Properties.IsLoading Then Return
             MyBase.OnValueChanged(e)
             RaiseEvent EditValueChanged(Me, EventArgs.Empty)
         End Sub

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Every test class joins this collection, so the tests run one at a time (the forms share one
-''' UI) and the image engine is started before System.Drawing, as Program.Main does.
+''' UI) and start as Program.Main does: WinForms first, then the image engine's setup.
 ''' </summary>
 <CollectionDefinition("App")>
 Public Class AppCollection
@@ -9,6 +9,7 @@ End Class
 
 Public Class AppFixture
     Public Sub New()
+        Application.EnableVisualStyles()
         MagickNativeLoader.Configure()
     End Sub
 End Class

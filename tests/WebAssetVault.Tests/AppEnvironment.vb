@@ -1,0 +1,29 @@
+Imports DevExpress.Dialogs.Core.Localization
+
+''' <summary>
+''' A fresh home and data folder for the program (through HOME and XDG_DATA_HOME), and the main
+''' window opened with the settings Program.Main applies.
+''' </summary>
+Friend Class AppEnvironment
+    Public ReadOnly Root As String = NewTempDir()
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("HOME", Root)
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Root, ".local", "share"))
+        Directory.CreateDirectory(Path.Combine(Root, ".local", "share"))
+    End Sub
+
+    Public ReadOnly Property DataDirectory As String
+        Get
+            Return Path.Combine(Root, ".local", "share", "WELDALIA", "WebAssetVault")
+        End Get
+    End Property
+
+    Public Function OpenMainForm() As MainForm
+        DevExpress.XtraEditors.WindowsFormsSettings.DefaultFont = New Font("Yu Gothic UI", 9.5!, FontStyle.Regular, GraphicsUnit.Point)
+        Dim form As New MainForm()
+        form.Show()
+        Ui.WaitFor(Function() form.bsiStatusText.Caption = "準備完了", what:="the ready status")
+        Return form
+    End Function
+End Class
