@@ -105,3 +105,14 @@ Friend Module Ui
         Return result
     End Function
 End Module
+
+Friend Module Answers
+    ''' <summary>Answers the next modal forms in turn by pressing the given buttons.</summary>
+    Friend Sub AnswerModals(ParamArray buttonTexts As String())
+        If buttonTexts.Length = 0 Then Return
+        Ui.WhenModal(Sub(dialog)
+                         AnswerModals(buttonTexts.Skip(1).ToArray())
+                         Ui.Press(dialog, buttonTexts(0))
+                     End Sub)
+    End Sub
+End Module
