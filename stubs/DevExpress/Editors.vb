@@ -936,10 +936,8 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Protected Overrides Sub OnValueChanged(e As EventArgs)
-            If Properties.IsLoading Then Return
-            MyBase.OnValueChanged(e)
-            RaiseEvent EditValueChanged(Me, EventArgs.Empty)
+        Private Sub RaiseEditValueChanged(sender As Object, e As EventArgs) Handles Me.ValueChanged
+            If Not Properties.IsLoading Then RaiseEvent EditValueChanged(Me, EventArgs.Empty)
         End Sub
     End Class
 
@@ -1038,10 +1036,8 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Protected Overrides Sub OnValueChanged(e As EventArgs)
-            If Properties.IsLoading Then Return
-            MyBase.OnValueChanged(e)
-            RaiseEvent EditValueChanged(Me, EventArgs.Empty)
+        Private Sub RaiseEditValueChanged(sender As Object, e As EventArgs) Handles Me.ValueChanged
+            If Not Properties.IsLoading Then RaiseEvent EditValueChanged(Me, EventArgs.Empty)
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
