@@ -215,6 +215,12 @@ Namespace DevExpress.XtraBars
         End Function
 
         Protected Sub UpdateLinks()
+            ' A caption set on a worker thread reaches the bars on the UI thread.
+            Dim host = Links.Select(Function(l) l.ToolStripItem.Owner).FirstOrDefault(Function(o) o IsNot Nothing AndAlso o.IsHandleCreated)
+            If host IsNot Nothing AndAlso host.InvokeRequired Then
+                host.BeginInvoke(New MethodInvoker(AddressOf UpdateLinks))
+                Return
+            End If
             For Each link In Links
                 UpdateLink(link, TypeOf link.ToolStripItem.Owner Is ToolStripDropDown)
             Next

@@ -75,7 +75,12 @@ Namespace DevExpress.XtraGrid
             End Get
         End Property
 
+        ''' <summary>Rows may change on worker threads (thumbnails); the view is refreshed on the UI thread.</summary>
         Private Sub OnListChanged(sender As Object, e As ListChangedEventArgs)
+            If InvokeRequired Then
+                If IsHandleCreated Then BeginInvoke(New MethodInvoker(Sub() _mainView?.OnDataSourceChanged()))
+                Return
+            End If
             _mainView?.OnDataSourceChanged()
         End Sub
 

@@ -11,6 +11,9 @@ Friend Class AppEnvironment
         Environment.SetEnvironmentVariable("HOME", Root)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Root, ".local", "share"))
         Directory.CreateDirectory(Path.Combine(Root, ".local", "share"))
+        Dim storage As New LibraryStorageService(DataDirectory)
+        storage.Config.InboxPath = Directory.CreateDirectory(Path.Combine(Root, "Inbox")).FullName
+        storage.SaveConfig()
     End Sub
 
     Public ReadOnly Property DataDirectory As String

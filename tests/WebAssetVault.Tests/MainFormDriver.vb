@@ -124,3 +124,20 @@ Friend Module MainFormDriver
         Ui.Press(dialog, "OK")
     End Sub
 End Module
+
+Friend Module DialogDriver
+    ''' <summary>Types a full path into the open-file dialog's name box and presses Open.</summary>
+    Friend Sub OpenFile(dialog As Form, filePath As String)
+        Ui.AllControls(dialog).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = filePath
+        Ui.Press(dialog, "Open")
+    End Sub
+
+    Friend Function Named(Of T As Control)(form As Form, name As String) As T
+        Return Ui.AllControls(form).OfType(Of T)().First(Function(c) c.Name = name)
+    End Function
+
+    ''' <summary>The point in the middle of a tree node.</summary>
+    Friend Function Middle(node As TreeNode) As Point
+        Return New Point(node.Bounds.Left + node.Bounds.Width \ 2, node.Bounds.Top + node.Bounds.Height \ 2)
+    End Function
+End Module

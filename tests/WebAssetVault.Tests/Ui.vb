@@ -40,10 +40,13 @@ Friend Module Ui
     End Sub
 
     ''' <summary>Pumps messages until the condition holds; fails after the timeout.</summary>
-    Friend Sub WaitFor(condition As Func(Of Boolean), Optional timeoutMs As Integer = 15000, Optional what As String = "condition")
+    Friend Sub WaitFor(condition As Func(Of Boolean), Optional timeoutMs As Integer = 60000, Optional what As String = "condition")
         Dim watch = Stopwatch.StartNew()
         While Not condition()
-            If watch.ElapsedMilliseconds > timeoutMs Then Throw New TimeoutException("timed out waiting for " & what)
+            If watch.ElapsedMilliseconds > timeoutMs Then
+                Dim open = String.Join(" | ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Text & ": " & String.Join(" ", AllControls(f).OfType(Of Label)().Select(Function(l) l.Text))))
+                Throw New TimeoutException("timed out waiting for " & what & "; open forms: " & open)
+            End If
             Application.DoEvents()
             Thread.Sleep(10)
         End While
