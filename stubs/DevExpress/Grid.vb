@@ -315,7 +315,7 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Friend Owner As WinExplorerView
         Private _imageSize As Size = New Size(256, 256)
         Private _itemWidth As Integer
-        Private _showDescription As Boolean = True
+        Private _showDescription As DefaultBoolean = DefaultBoolean.Default
 
         Public Property ImageSize As Size
             Get
@@ -335,11 +335,11 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
             End Set
         End Property
 
-        Public Property ShowDescription As Boolean
+        Public Property ShowDescription As DefaultBoolean
             Get
                 Return _showDescription
             End Get
-            Set(value As Boolean)
+            Set(value As DefaultBoolean)
                 _showDescription = value : Owner?.Relayout()
             End Set
         End Property
@@ -453,7 +453,7 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
         Private ReadOnly Property TileSize As Size
             Get
                 Dim w = Math.Max(OptionsViewStyles.ExtraLarge.ItemWidth, ImageSize.Width + 2 * Pad)
-                Dim lines = If(OptionsViewStyles.ExtraLarge.ShowDescription AndAlso ColumnSet.DescriptionColumn IsNot Nothing, 2, 1)
+                Dim lines = If(OptionsViewStyles.ExtraLarge.ShowDescription <> DefaultBoolean.False AndAlso ColumnSet.DescriptionColumn IsNot Nothing, 2, 1)
                 Dim textHeight = If(_grid Is Nothing, 16, _grid.Font.Height)
                 Return New Size(w, ImageSize.Height + 2 * Pad + lines * (textHeight + 2))
             End Get
@@ -544,7 +544,7 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
             Dim flags = TextFormatFlags.HorizontalCenter Or TextFormatFlags.EndEllipsis Or TextFormatFlags.SingleLine
             Dim text = GetRowCellValue(rowHandle, ColumnSet.TextColumn)
             TextRenderer.DrawText(g, If(text Is Nothing, String.Empty, text.ToString()), _grid.Font, New Rectangle(bounds.X + 2, textTop, bounds.Width - 4, lineHeight), _grid.ForeColor, flags)
-            If OptionsViewStyles.ExtraLarge.ShowDescription AndAlso ColumnSet.DescriptionColumn IsNot Nothing Then
+            If OptionsViewStyles.ExtraLarge.ShowDescription <> DefaultBoolean.False AndAlso ColumnSet.DescriptionColumn IsNot Nothing Then
                 Dim description = GetRowCellValue(rowHandle, ColumnSet.DescriptionColumn)
                 TextRenderer.DrawText(g, If(description Is Nothing, String.Empty, description.ToString()), _grid.Font, New Rectangle(bounds.X + 2, textTop + lineHeight, bounds.Width - 4, lineHeight), SystemColors.GrayText, flags)
             End If
