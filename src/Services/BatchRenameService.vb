@@ -70,8 +70,8 @@ Namespace Services
         End Function
 
         ''' <summary>
-        ''' 置換 → 接頭辞・接尾辞 → 全角英数の半角化 → 空白のハイフン化 → ハイフン連続の圧縮 → 連番 → 小文字化の順に適用する。
-        ''' 拡張子は保持し、小文字化だけは拡張子にも及ぶ。
+        ''' 置換 → 全角英数の半角化 → 空白・アンダースコアのハイフン化 → ハイフン連続の圧縮と前後の除去 → 連番
+        ''' → 接頭辞・接尾辞 → 小文字化の順に適用する。拡張子は保持し、小文字化だけは拡張子にも及ぶ。
         ''' </summary>
         Private Shared Function ComputeNewFileName(fileName As String, opts As RenameRuleOptions, index As Integer) As String
             Dim ext = Path.GetExtension(fileName)
@@ -82,11 +82,9 @@ Namespace Services
                 name = Regex.Replace(name, Regex.Escape(opts.SearchText), If(opts.ReplaceText, String.Empty).Replace("$", "$$"), matchOptions)
             End If
 
-            name = If(opts.Prefix, String.Empty) & name & If(opts.Suffix, String.Empty)
-
             If opts.NormalizeFullWidthAlnum Then name = ToHalfWidthAlnum(name)
-            If opts.ReplaceSpaceWithHyphen Then name = Regex.Replace(name, "\s", "-")
-            If opts.CollapseHyphens Then name = Regex.Replace(name, "-{2,}", "-")
+            If opts.ReplaceSpaceWithHyphen Then name = Regex.Replace(name, "[\s_]", "-")
+            If opts.CollapseHyphens Then name = Regex.Replace(name, "-{2,}", "-").Trim("-"c)
 
             If opts.EnableSequence Then
                 Dim number = (opts.StartNumber + index * opts.StepNumber).ToString("D" & Math.Max(1, opts.ZeroPadDigits).ToString(CultureInfo.InvariantCulture), CultureInfo.InvariantCulture)
@@ -101,7 +99,7 @@ Namespace Services
                 End Select
             End If
 
-            Dim result = name & ext
+            Dim result = If(opts.Prefix, String.Empty) & name & If(opts.Suffix, String.Empty) & ext
             If opts.ToLowerCase Then result = result.ToLowerInvariant()
             Return result
         End Function

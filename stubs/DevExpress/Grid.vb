@@ -679,11 +679,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .MultiSelect = False,
                 .BackgroundColor = SystemColors.Window, .BorderStyle = Windows.Forms.BorderStyle.None}
             If _rowHeight > 0 Then _table.RowTemplate.Height = _rowHeight
-            For Each column In Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex)
-                _table.Columns.Add(New DataGridViewTextBoxColumn() With {.HeaderText = column.Caption, .DataPropertyName = column.FieldName,
-                                   .Name = column.Name, .Width = column.Width, .MinimumWidth = Math.Max(2, column.MinWidth), .Tag = column,
-                                   .SortMode = DataGridViewColumnSortMode.NotSortable})
-            Next
             AddHandler _table.CellFormatting, AddressOf OnCellFormatting
             AddHandler _table.CurrentCellChanged, Sub() MyBase.FocusedRowHandle = If(_table.CurrentCell Is Nothing, Integer.MinValue, _table.CurrentCell.RowIndex)
             AddHandler _table.MouseDown, AddressOf OnTableMouseDown
@@ -694,7 +689,17 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Sub
 
         Friend Overrides Sub OnDataSourceChanged()
-            If _table IsNot Nothing AndAlso Not ReferenceEquals(_table.DataSource, GridControl?.DataSource) Then _table.DataSource = GridControl?.DataSource
+            If _table IsNot Nothing Then
+                ' The designers add the columns after the view is attached, so they are built with the first data.
+                If _table.ColumnCount = 0 Then
+                    For Each column In Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex)
+                        _table.Columns.Add(New DataGridViewTextBoxColumn() With {.HeaderText = column.Caption, .DataPropertyName = column.FieldName,
+                                           .Name = column.Name, .Width = column.Width, .MinimumWidth = Math.Max(2, column.MinWidth), .Tag = column,
+                                           .SortMode = DataGridViewColumnSortMode.NotSortable})
+                    Next
+                End If
+                If Not ReferenceEquals(_table.DataSource, GridControl?.DataSource) Then _table.DataSource = GridControl?.DataSource
+            End If
             MyBase.OnDataSourceChanged()
         End Sub
 

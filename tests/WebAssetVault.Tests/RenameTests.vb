@@ -23,7 +23,8 @@ Public Class RenameEngineTests
         Assert.Equal("my photo  final.png|ａｂｃ１２--x.png", NewNames(files, New RenameRuleOptions With {.ToLowerCase = True}))
         Assert.Equal("pre-My Photo  Final-post.PNG|pre-ＡＢＣ１２--x-post.png", NewNames(files, New RenameRuleOptions With {.Prefix = "pre-", .Suffix = "-post"}))
         Assert.Equal("010_My Photo  Final.PNG|015_ＡＢＣ１２--x.png", NewNames(files, New RenameRuleOptions With {.EnableSequence = True, .SequencePosition = Models.SequencePosition.Prefix, .StartNumber = 10, .StepNumber = 5, .ZeroPadDigits = 3, .SequenceSeparator = "_"}))
-        Assert.Equal("01.PNG|02.png", NewNames(files, New RenameRuleOptions With {.EnableSequence = True, .SequencePosition = Models.SequencePosition.ReplaceBaseName}))
+        Assert.Equal("p01s.PNG|p02s.png", NewNames(files, New RenameRuleOptions With {.EnableSequence = True, .SequencePosition = Models.SequencePosition.ReplaceBaseName, .SequenceSeparator = "", .Prefix = "p", .Suffix = "s"}))
+        Assert.Equal("draft-one.png", NewNames(Items("_draft　one_.png"), New RenameRuleOptions With {.ReplaceSpaceWithHyphen = True, .CollapseHyphens = True}))
         Assert.Equal("ＡＢＣ１２--x-01.png|My Photo  Final-02.PNG", NewNames(files, New RenameRuleOptions With {.EnableSequence = True, .SortOrder = RenameSortOrder.FileNameAsc}))
 
         Dim rows = _service.BuildPreview(files, New RenameRuleOptions With {.ToLowerCase = True})
