@@ -122,6 +122,14 @@ Public Class BatchRenameFormTests
                        Assert.Equal({"my-photo-01.png", "abc-test-02.png", "z-shot-03.jpg"}, form.gvPreview.GetRowCellValues())
                        Assert.True(form.btnExecuteRename.Enabled)
 
+                       ' The preview's context menu copies the new name of the row under the pointer.
+                       Dim table = form.grdPreview.Controls.OfType(Of DataGridView)().Single()
+                       Dim cell = table.GetCellDisplayRectangle(1, 1, False)
+                       Dim onMouseDown = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                       onMouseDown.Invoke(table, {New MouseEventArgs(MouseButtons.Right, 1, cell.X + 5, cell.Y + 5, 0)})
+                       Ui.Click(form, form.bbiPreviewCopyNewName)
+                       Assert.Equal("abc-test-02.png", Clipboard.GetText())
+
                        AnswerModals("Yes", "OK")
                        form.btnExecuteRename.PerformClick()
                        Ui.WaitFor(Function() File.Exists(Path.Combine(dir, "z-shot-03.jpg")) AndAlso form.btnUndoLast.Enabled, what:="the rename")
