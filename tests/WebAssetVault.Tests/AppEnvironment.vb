@@ -22,6 +22,15 @@ Friend Class AppEnvironment
         End Get
     End Property
 
+    ''' <summary>Opens the main window on the UI thread, runs the action on it and closes it.</summary>
+    Public Sub Use(action As Action(Of MainForm))
+        Ui.Run(Sub()
+                   Using form = OpenMainForm()
+                       action(form)
+                   End Using
+               End Sub)
+    End Sub
+
     Public Function OpenMainForm() As MainForm
         DevExpress.XtraEditors.WindowsFormsSettings.DefaultFont = New Font("Yu Gothic UI", 9.5!, FontStyle.Regular, GraphicsUnit.Point)
         Dim form As New MainForm()

@@ -12,14 +12,6 @@ Public Class MainFormFileJobTests
         Assert.True(New LibraryStorageService(_env.DataDirectory).AddLibraryFolder(_library))
     End Sub
 
-    Private Sub Use(action As Action(Of MainForm))
-        Ui.Run(Sub()
-                   Using form = _env.OpenMainForm()
-                       action(form)
-                   End Using
-               End Sub)
-    End Sub
-
     Private Function Storage() As LibraryStorageService
         Return New LibraryStorageService(_env.DataDirectory)
     End Function
@@ -36,7 +28,7 @@ Public Class MainFormFileJobTests
     <Fact>
     Public Sub Job15_ImportByDialogCopiesWithAUniqueName()
         Dim source = WritePng(Path.Combine(_outside, "a.png"), 8, 8)
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 Ui.WhenModal(Sub(dialog) OpenFile(dialog, source))
                 Ui.Click(form, form.bbiImportFiles)
@@ -50,7 +42,7 @@ Public Class MainFormFileJobTests
     Public Sub Job16_DroppedFilesAreCopiedOrMovedWithShift()
         Dim copied = WritePng(Path.Combine(_outside, "copied.png"), 8, 8)
         Dim moved = WritePng(Path.Combine(_outside, "moved.png"), 8, 8)
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 DropOn(form.grdAssets, FileDrop(copied), 8)
                 Ui.WaitFor(Function() Imported(form) AndAlso Shown(form).Contains("copied.png"), what:="the copy")
@@ -66,7 +58,7 @@ Public Class MainFormFileJobTests
     Public Sub Job17_AssetsDraggedOntoATreeFolderMoveWithTheirMetadata()
         Dim subFolder = Directory.CreateDirectory(Path.Combine(_library, "sub")).FullName
         Storage().SetTags(Path.Combine(_library, "a.png"), {"hero"})
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 Dim target = NodeFor(form, _library)
                 target.Expand()
@@ -87,7 +79,7 @@ Public Class MainFormFileJobTests
         Storage().SetTags(Path.Combine(photos, "p.png"), {"kept"})
         Dim images = Path.Combine(_library, "images")
         Dim archive = Path.Combine(_library, "archive")
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 Ui.WhenModal(Sub(box) TypeAndOk(box, "archive"))
                 Ui.Click(form, form.bbiTreeNewFolder)
@@ -107,7 +99,7 @@ Public Class MainFormFileJobTests
             End Sub)
         Assert.Equal("kept", Storage().GetMetadata(Path.Combine(archive, "images", "p.png")).Tags.Single())
 
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 NodeFor(form, _library).Expand()
                 ShowFolder(form, archive)
@@ -121,7 +113,7 @@ Public Class MainFormFileJobTests
     <Fact>
     Public Sub Job19_DeletedAssetsLoseTheirFilesAndMetadata()
         Storage().SetTags(Path.Combine(_library, "a.png"), {"gone"})
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 ClickTile(form, 0)
                 AnswerModals("Yes")
@@ -135,7 +127,7 @@ Public Class MainFormFileJobTests
     <Fact>
     Public Sub Job21_CtrlZUndoesTheLastRenameWithItsMetadata()
         Storage().SetTags(Path.Combine(_library, "a.png"), {"hero"})
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 ClickTile(form, 0)
                 Ui.WhenModal(Sub(renameForm)
@@ -160,7 +152,7 @@ Public Class MainFormFileJobTests
 
     <Fact>
     Public Sub Job23_SettingsFromTheMenuAreSaved()
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 Ui.WhenModal(Sub(dialog)
                                  Ui.WaitFor(Function() Named(Of Label)(dialog, "lblCacheInfo").Text.Contains("ファイル"), what:="the cache size")
                                  Named(Of ComboBox)(dialog, "cmbDropMode").SelectedIndex = 1
@@ -174,7 +166,7 @@ Public Class MainFormFileJobTests
     <Fact>
     Public Sub Job24_AboutShowsTheVersion()
         Dim version As String = Nothing
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 Ui.WhenModal(Sub(about)
                                  version = Named(Of Label)(about, "lblVersion").Text
                                  Named(Of Button)(about, "btnClose").PerformClick()
@@ -186,7 +178,7 @@ Public Class MainFormFileJobTests
 
     <Fact>
     Public Sub Job26_ExitSavesPendingEditsAndLayout()
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 ClickTile(form, 0)
                 form.memMetaNotes.Text = "typed just before exit"

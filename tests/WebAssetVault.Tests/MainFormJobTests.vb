@@ -21,21 +21,13 @@ Public Class MainFormJobTests
         Assert.True(New LibraryStorageService(_env.DataDirectory).AddLibraryFolder(_library))
     End Sub
 
-    Private Sub Use(action As Action(Of MainForm))
-        Ui.Run(Sub()
-                   Using form = _env.OpenMainForm()
-                       action(form)
-                   End Using
-               End Sub)
-    End Sub
-
     Private Function Settings() As LibraryConfig
         Return New LibraryStorageService(_env.DataDirectory).Config
     End Function
 
     <Fact>
     Public Sub Job02_RegisterALibraryFromTheFileMenu()
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 Ui.WhenModal(Sub(dialog) ChooseFolder(dialog, _library))
                 Ui.Click(form, form.bbiAddLibrary)
                 Ui.WaitFor(Function() NodeFor(form, _library) IsNot Nothing, what:="the library root")
@@ -46,7 +38,7 @@ Public Class MainFormJobTests
     <Fact>
     Public Sub Job03_UnregisterALibraryLeavesItsFiles()
         WithLibrary("a.png")
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 AnswerModals("Yes")
                 Ui.Click(form, form.bbiTreeRemoveLibrary)
@@ -59,7 +51,7 @@ Public Class MainFormJobTests
     <Fact>
     Public Sub Job04_ChangeTheInboxFolder()
         Dim newInbox = NewTempDir()
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 Ui.WhenModal(Sub(dialog) ChooseFolder(dialog, newInbox))
                 Ui.Click(form, form.bbiTreeChangeInbox)
                 Ui.WaitFor(Function() NodeFor(form, Function(d) d.NodeKind = FolderNodeKind.Inbox).Tag.FullPath = newInbox, what:="the new inbox")
@@ -71,7 +63,7 @@ Public Class MainFormJobTests
     Public Sub Job05_BrowseAFolderShowsTilesSubfoldersAndCachesThumbnails()
         WithLibrary("a.png", "b.jpg", "c.svg", "d.webp", "e.avif")
         Directory.CreateDirectory(Path.Combine(_library, "sub"))
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 Assert.Equal({"a.png", "b.jpg", "c.svg", "d.webp", "e.avif"}, Shown(form))
                 Assert.All(Displayed(form), Sub(i)
@@ -93,7 +85,7 @@ Public Class MainFormJobTests
         Dim storage As New LibraryStorageService(_env.DataDirectory)
         storage.SetFavorite(Path.Combine(_library, "b.png"), True)
         storage.SetFavorite(inboxFile, True)
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, Nothing)
                 Assert.Equal({"b.png", "c.png"}, Shown(form))
             End Sub)
@@ -102,7 +94,7 @@ Public Class MainFormJobTests
     <Fact>
     Public Sub Job07_RefreshRereadsTheFolder()
         WithLibrary("a.png")
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 WritePng(Path.Combine(_library, "new.png"), 8, 8)
                 Key(form, Keys.F5)
@@ -113,7 +105,7 @@ Public Class MainFormJobTests
     <Fact>
     Public Sub Job08_SearchFilterSortAndReset()
         WithLibrary("apple.png", "berry.jpg", "cherry.svg")
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 form.txtSearch.Text = "rr"
                 Ui.WaitFor(Function() Shown(form).SequenceEqual({"berry.jpg", "cherry.svg"}), what:="the search")
@@ -134,7 +126,7 @@ Public Class MainFormJobTests
 
     <Fact>
     Public Sub Job09_PaneAndThumbnailSizeAreSavedAndRestored()
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 Key(form, Keys.Control Or Keys.B)
                 Assert.True(form.splOuter.Collapsed)
                 Key(form, Keys.Control Or Keys.B)
@@ -145,13 +137,13 @@ Public Class MainFormJobTests
             End Sub)
         Assert.Equal(200, Settings().ThumbnailSize)
         Assert.True(Settings().HasWindowLocation)
-        Use(Sub(form) Assert.Equal(200, form.trkThumbSize.Value))
+        _env.Use(Sub(form) Assert.Equal(200, form.trkThumbSize.Value))
     End Sub
 
     <Fact>
     Public Sub Job10_PreviewShowsTheFocusedPictureOnTheChosenBackground()
         WithLibrary("a.png")
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 ClickTile(form, 0)
                 Ui.WaitFor(Function() form.picPreview.Image IsNot Nothing, what:="the preview")
@@ -168,7 +160,7 @@ Public Class MainFormJobTests
     Public Sub Job11_InspectorShowsDetailsAndSavesTagsMemoAndFavourite()
         WithLibrary("a.png")
         Dim file = Path.Combine(_library, "a.png")
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 ClickTile(form, 0)
                 Assert.Equal("PNG", form.lblMetaFormat.Text)
@@ -189,7 +181,7 @@ Public Class MainFormJobTests
     <Fact>
     Public Sub Job12_BulkTagsAndFavouriteForASelection()
         WithLibrary("a.png", "b.png")
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 SelectAll(form)
                 Ui.WhenModal(Sub(box) TypeAndOk(box, "banner; sale"))
@@ -207,7 +199,7 @@ Public Class MainFormJobTests
     <Fact>
     Public Sub Job13_CopyPathImgTagAndImage()
         WithLibrary("a.png")
-        Use(Sub(form)
+        _env.Use(Sub(form)
                 ShowFolder(form, _library)
                 ClickTile(form, 0)
                 Ui.Click(form, form.bbiAssetCopyPath)

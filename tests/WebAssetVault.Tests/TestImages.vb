@@ -9,21 +9,19 @@ Friend Module TestImages
     End Function
 
     Friend Function WritePng(path As String, width As Integer, height As Integer) As String
-        Using bmp As New Bitmap(width, height)
-            Using g = Graphics.FromImage(bmp)
-                g.Clear(Color.CornflowerBlue)
-            End Using
-            bmp.Save(path, Imaging.ImageFormat.Png)
-        End Using
-        Return path
+        Return WriteBitmap(path, width, height, Color.CornflowerBlue, Imaging.ImageFormat.Png)
     End Function
 
     Friend Function WriteJpeg(path As String, width As Integer, height As Integer) As String
+        Return WriteBitmap(path, width, height, Color.Orange, Imaging.ImageFormat.Jpeg)
+    End Function
+
+    Private Function WriteBitmap(path As String, width As Integer, height As Integer, fill As Color, format As Imaging.ImageFormat) As String
         Using bmp As New Bitmap(width, height)
             Using g = Graphics.FromImage(bmp)
-                g.Clear(Color.Orange)
+                g.Clear(fill)
             End Using
-            bmp.Save(path, Imaging.ImageFormat.Jpeg)
+            bmp.Save(path, format)
         End Using
         Return path
     End Function
