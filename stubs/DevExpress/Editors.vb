@@ -822,10 +822,9 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    ''' <summary>Text box with a grey prompt shown while it is empty.</summary>
+    ''' <summary>Text box that shows its NullValuePrompt in grey while it is empty and not focused.</summary>
     Public Class TextEdit
         Inherits TextBox
-        Private ReadOnly _prompt As New Label() With {.ForeColor = Color.Gray, .BackColor = Color.Transparent, .AutoSize = False, .Dock = DockStyle.Fill, .Visible = False}
 
         Public ReadOnly Property Properties As RepositoryItemTextEdit
         Public Event EditValueChanged As EventHandler
@@ -833,8 +832,6 @@ Namespace DevExpress.XtraEditors
         Public Sub New()
             Properties = CreateProperties()
             Properties.Owner = Me
-            Controls.Add(_prompt)
-            AddHandler _prompt.Click, Sub() Focus()
         End Sub
 
         Protected Overridable Function CreateProperties() As RepositoryItemTextEdit
@@ -851,8 +848,18 @@ Namespace DevExpress.XtraEditors
         End Property
 
         Friend Sub UpdatePrompt()
-            _prompt.Text = Properties.NullValuePrompt
-            _prompt.Visible = TextLength = 0 AndAlso Not Focused AndAlso Properties.NullValuePrompt.Length > 0
+            Invalidate()
+        End Sub
+
+        Protected Overrides Sub WndProc(ByRef m As Message)
+            MyBase.WndProc(m)
+            Const WM_PAINT As Integer = &HF
+            If m.Msg = WM_PAINT AndAlso TextLength = 0 AndAlso Not Focused AndAlso Properties.NullValuePrompt.Length > 0 AndAlso IsHandleCreated Then
+                Using g = CreateGraphics()
+                    TextRenderer.DrawText(g, Properties.NullValuePrompt, Font, ClientRectangle, SystemColors.GrayText,
+                                          TextFormatFlags.Left Or TextFormatFlags.Top Or TextFormatFlags.WordBreak Or TextFormatFlags.TextBoxControl)
+                End Using
+            End If
         End Sub
 
         Protected Overrides Sub OnTextChanged(e As EventArgs)
