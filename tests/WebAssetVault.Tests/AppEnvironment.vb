@@ -35,7 +35,7 @@ Friend Class AppEnvironment
         DevExpress.XtraEditors.WindowsFormsSettings.DefaultFont = New Font("Yu Gothic UI", 9.5!, FontStyle.Regular, GraphicsUnit.Point)
         Dim form As New MainForm()
         form.Show()
-        Ui.WaitFor(Function() form.bsiStatusText.Caption.Contains("完了"), what:="the ready status")
+        Ui.WaitFor(Function() IsLoaded(form), what:="the loaded inbox")
         Return form
     End Function
 End Class

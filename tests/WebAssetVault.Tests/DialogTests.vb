@@ -60,6 +60,7 @@ Public Class SettingsDialogTests
     Public Async Function CacheIsShownAndClearedAndOkSavesInboxAndModes() As Task
         Dim dataDir = NewTempDir()
         Dim storage As New LibraryStorageService(dataDir)
+        storage.Config.InboxPath = NewTempDir()
         Dim thumbs As New ThumbnailService(storage.ThumbnailCacheDirectory)
         Dim picture = WritePng(Path.Combine(NewTempDir(), "a.png"), 300, 300)
         Dim info As New FileInfo(picture)

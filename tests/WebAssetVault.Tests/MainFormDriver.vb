@@ -5,7 +5,7 @@ Imports WebAssetVault.Models
 Friend Module MainFormDriver
     Friend Function IsLoaded(form As MainForm) As Boolean
         Dim status = form.bsiStatusText.Caption
-        Return status.StartsWith("読み込み完了", StringComparison.Ordinal) OrElse status.StartsWith("準備完了", StringComparison.Ordinal)
+        Return status.StartsWith("読み込み完了", StringComparison.Ordinal) OrElse status.StartsWith("準備完了（", StringComparison.Ordinal)
     End Function
 
     Friend Function NodeFor(form As MainForm, predicate As Func(Of FolderTreeNode, Boolean)) As TreeNode

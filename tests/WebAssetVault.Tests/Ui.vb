@@ -8,6 +8,7 @@ Imports DevExpress.XtraBars
 Friend Module Ui
     Private ReadOnly _work As New BlockingCollection(Of Action)()
     Private ReadOnly _thread As Thread = StartUiThread()
+    Private ReadOnly _pendingAnswers As New List(Of Windows.Forms.Timer)
 
     Private Function StartUiThread() As Thread
         Dim t As New Thread(Sub()
@@ -31,6 +32,11 @@ Friend Module Ui
                           Catch ex As Exception
                               failure = ex
                           Finally
+                              ' Answers still waiting for a dialog end with the test that set them.
+                              For Each timer In _pendingAnswers
+                                  timer.Dispose()
+                              Next
+                              _pendingAnswers.Clear()
                               done.Set()
                           End Try
                       End Sub)
@@ -67,10 +73,12 @@ Friend Module Ui
     Friend Sub WhenModal(handler As Action(Of Form))
         Dim known As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim timer As New Windows.Forms.Timer() With {.Interval = 50}
+        _pendingAnswers.Add(timer)
         AddHandler timer.Tick, Sub()
                                    Dim modal = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) Not known.Contains(f) AndAlso f.Visible)
                                    If modal Is Nothing Then Return
                                    timer.Stop()
+                                   _pendingAnswers.Remove(timer)
                                    timer.Dispose()
                                    handler(modal)
                                End Sub
