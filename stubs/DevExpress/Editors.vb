@@ -104,18 +104,6 @@ Namespace DevExpress.XtraEditors.Repository
             _items = owner.Items
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As Object
-            Get
-                Return _items(index)
-            End Get
-        End Property
-
         Public Function Add(item As Object) As Integer
             Return _items.Add(item)
         End Function
@@ -430,10 +418,6 @@ Namespace DevExpress.XtraEditors
                 End Try
             End Get
         End Property
-
-        Protected Overridable Sub OnDpiChanged(e As DpiChangedEventArgs)
-            RaiseEvent DpiChanged(Me, e)
-        End Sub
     End Class
 
     Public Class DpiChangedEventArgs

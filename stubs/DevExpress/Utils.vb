@@ -1,7 +1,5 @@
 ' Stand-in for DevExpress (Utils, Skins, LookAndFeel, Data, Dialogs localization), built on
 ' System.Windows.Forms and the Svg package. Only the members WebAssetVault calls.
-Imports System.IO
-Imports System.Text
 
 Namespace DevExpress.Utils
     Public Enum DefaultBoolean
@@ -177,7 +175,7 @@ Namespace DevExpress.Utils
         Implements ISupportInitialize
 
         Public Property ImageSize As Size = New Size(16, 16)
-        Public ReadOnly Property Images As New List(Of Svg.SvgImage)
+        Private ReadOnly Images As New List(Of Svg.SvgImage)
 
         Public Sub New()
         End Sub
@@ -242,12 +240,6 @@ Namespace DevExpress.Utils.Svg
         Public Sub New(svgText As String)
             _svgText = svgText
         End Sub
-
-        Public Shared Function FromStream(stream As Stream) As SvgImage
-            Using reader As New StreamReader(stream, Encoding.UTF8)
-                Return New SvgImage(reader.ReadToEnd())
-            End Using
-        End Function
 
         ''' <summary>A new bitmap of the given size; the caller owns it.</summary>
         Public Function Render(size As Size) As Bitmap
