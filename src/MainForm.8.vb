@@ -125,13 +125,15 @@ Partial Public Class MainForm
                                              ' already be replaced.
                                              If ct.IsCancellationRequested Then Return
 
-                                             If thumb Is Nothing Then Return
-
                                              ' The lock is shared with the UI flush. Items are
                                              ' queued here and repainted in batches by
-                                             ' tmrThumbUiFlush, not one by one.
+                                             ' tmrThumbUiFlush, not one by one. A failed decode
+                                             ' gets the shared error placeholder and counts as
+                                             ' loaded, so it is not queued again.
                                              SyncLock _thumbnailUiFlushLock
-                                                 target.ThumbnailImage = thumb
+                                                 target.ThumbnailImage = If(thumb, _sharedErrorPlaceholder)
+                                                 target.HasDecodeError = thumb Is Nothing
+                                                 target.DecodeErrorMessage = If(thumb Is Nothing, result.ErrorMessage, String.Empty)
                                                  target.IsThumbnailLoaded = True
 
                                                  If measured.IsValid Then
