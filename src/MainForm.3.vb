@@ -499,7 +499,9 @@ Partial Public Class MainForm
         Dim tag = GetSelectedTagFilter()
         Dim sortSpec = GetSelectedSortSpec()
 
-        Dim filteredAndSortedList = _scanner.ApplyFilterAndSort(_allFolderItems, txtSearch.Text, format, sizeMode, chkFavoritesOnly.Checked, tag, sortSpec.Item1, sortSpec.Item2)
+        ' The ★ node's view is favourites-only, so an item un-favourited there leaves it at once.
+        Dim favoritesOnly = chkFavoritesOnly.Checked OrElse (_activeTreeNode IsNot Nothing AndAlso _activeTreeNode.NodeKind = FolderNodeKind.Favorites)
+        Dim filteredAndSortedList = _scanner.ApplyFilterAndSort(_allFolderItems, txtSearch.Text, format, sizeMode, favoritesOnly, tag, sortSpec.Item1, sortSpec.Item2)
 
         wevAssets.BeginUpdate()
         Try
