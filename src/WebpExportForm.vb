@@ -254,6 +254,9 @@ Public Class WebpExportForm
             XtraMessageBox.Show(Me, resultMessage.ToString().Trim(), "WebP書き出し結果", MessageBoxButtons.OK, If(summary.FailedCount > 0, MessageBoxIcon.Warning, MessageBoxIcon.Information))
 
             If summary.SucceededCount > 0 Then
+                ' A modal form may close as soon as DialogResult is set, so the busy state is
+                ' cleared first; otherwise the closing handler would ask to stop a finished export.
+                _isBusy = False
                 Me.DialogResult = DialogResult.OK
             End If
 

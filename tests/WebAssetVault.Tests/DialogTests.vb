@@ -2,19 +2,33 @@ Imports ImageMagick
 
 <Collection("App")>
 Public Class WebpExportFormTests
+    ''' <summary>
+    ''' One export in the modal dialog, as the main window opens it; the dialog closes itself
+    ''' after a run that wrote files, else by its close button, and asks no "still running" question.
+    ''' </summary>
     Private Shared Function Export(sources As String(), configure As Action(Of WebpExportForm)) As WebpExportSummary
         Dim summary As WebpExportSummary = Nothing
+        Dim confirmations = 0
         Ui.Run(Sub()
                    Using form As New WebpExportForm(sources, New CompositeImageDecoder())
-                       form.Show()
-                       Ui.Pump(50)
-                       configure(form)
-                       AnswerModals("OK")
-                       form.btnExport.PerformClick()
-                       Ui.WaitFor(Function() form.LastSummary IsNot Nothing AndAlso form.btnClose.Enabled, what:="the export")
+                       Ui.WhenModal(Sub(shown)
+                                        configure(form)
+                                        Ui.WhenModal(Sub(resultBox)
+                                                         Ui.WhenModal(Sub(confirm)
+                                                                          confirmations += 1
+                                                                          Ui.Press(confirm, "No")
+                                                                      End Sub)
+                                                         Ui.Press(resultBox, "OK")
+                                                     End Sub)
+                                        form.btnExport.PerformClick()
+                                        Ui.WaitFor(Function() form.LastSummary IsNot Nothing AndAlso form.btnClose.Enabled, what:="the export")
+                                        If form.Visible Then form.btnClose.PerformClick()
+                                    End Sub)
+                       form.ShowDialog()
                        summary = form.LastSummary
                    End Using
                End Sub)
+        Assert.Equal(0, confirmations)
         Return summary
     End Function
 
