@@ -455,10 +455,13 @@ Namespace DevExpress.XtraEditors
             Using box As New Form() With {.Text = title, .FormBorderStyle = FormBorderStyle.FixedDialog, .MinimizeBox = False, .MaximizeBox = False,
                                           .StartPosition = FormStartPosition.CenterParent, .ClientSize = New Size(360, 120), .ShowInTaskbar = False}
                 If WindowsFormsSettings.DefaultFont IsNot Nothing Then box.Font = WindowsFormsSettings.DefaultFont
-                Dim label As New Label() With {.Text = prompt, .AutoSize = False, .Bounds = New Rectangle(12, 10, 336, 24)}
-                Dim input As New TextBox() With {.Text = If(defaultText, String.Empty), .Bounds = New Rectangle(12, 38, 336, 24), .Name = "txtInput"}
-                Dim ok As New Button() With {.Text = "OK", .DialogResult = DialogResult.OK, .Bounds = New Rectangle(186, 80, 78, 28)}
-                Dim cancel As New Button() With {.Text = "キャンセル", .DialogResult = DialogResult.Cancel, .Bounds = New Rectangle(270, 80, 78, 28)}
+                ' The prompt wraps, and the box grows by the lines it needs beyond the first.
+                Dim extra = Math.Max(0, TextRenderer.MeasureText(prompt, box.Font, New Size(336, 0), TextFormatFlags.WordBreak).Height - 24)
+                box.ClientSize = New Size(360, 120 + extra)
+                Dim label As New Label() With {.Text = prompt, .AutoSize = False, .Bounds = New Rectangle(12, 10, 336, 24 + extra)}
+                Dim input As New TextBox() With {.Text = If(defaultText, String.Empty), .Bounds = New Rectangle(12, 38 + extra, 336, 24), .Name = "txtInput"}
+                Dim ok As New Button() With {.Text = "OK", .DialogResult = DialogResult.OK, .Bounds = New Rectangle(186, 80 + extra, 78, 28)}
+                Dim cancel As New Button() With {.Text = "キャンセル", .DialogResult = DialogResult.Cancel, .Bounds = New Rectangle(270, 80 + extra, 78, 28)}
                 box.Controls.AddRange(New Control() {label, input, ok, cancel})
                 box.AcceptButton = ok
                 box.CancelButton = cancel

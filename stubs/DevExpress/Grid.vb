@@ -563,27 +563,43 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
             If e.Button = MouseButtons.Left OrElse Not IsRowSelected(hit.RowHandle) Then SelectByUser(hit.RowHandle, Control.ModifierKeys)
         End Sub
 
+        ''' <summary>
+        ''' A row focused without Shift, by a click, a key or the program, is where the next Shift
+        ''' range starts.
+        ''' </summary>
+        Public Overrides Property FocusedRowHandle As Integer
+            Get
+                Return MyBase.FocusedRowHandle
+            End Get
+            Set(value As Integer)
+                MyBase.FocusedRowHandle = value
+                _anchorRow = MyBase.FocusedRowHandle
+            End Set
+        End Property
+
         ''' <summary>Ctrl toggles, Shift extends from the anchor, otherwise the row alone is selected.</summary>
         Private Sub SelectByUser(rowHandle As Integer, modifiers As Keys)
+            Dim anchor = _anchorRow
+            Dim toggle = OptionsSelection.MultiSelect AndAlso (modifiers And Keys.Control) = Keys.Control
+            Dim extend = Not toggle AndAlso OptionsSelection.MultiSelect AndAlso (modifiers And Keys.Shift) = Keys.Shift AndAlso IsValidRowHandle(anchor)
             BeginSelection()
             Try
-                If OptionsSelection.MultiSelect AndAlso (modifiers And Keys.Control) = Keys.Control Then
+                If toggle Then
                     If IsRowSelected(rowHandle) Then UnselectRow(rowHandle) Else SelectRow(rowHandle)
-                    _anchorRow = rowHandle
-                ElseIf OptionsSelection.MultiSelect AndAlso (modifiers And Keys.Shift) = Keys.Shift AndAlso IsValidRowHandle(_anchorRow) Then
+                ElseIf extend Then
                     ClearSelection()
-                    For h = Math.Min(_anchorRow, rowHandle) To Math.Max(_anchorRow, rowHandle)
+                    For h = Math.Min(anchor, rowHandle) To Math.Max(anchor, rowHandle)
                         SelectRow(h)
                     Next
                 Else
                     ClearSelection()
                     SelectRow(rowHandle)
-                    _anchorRow = rowHandle
                 End If
             Finally
                 EndSelection()
             End Try
             FocusedRowHandle = rowHandle
+            If extend Then _anchorRow = anchor
         End Sub
 
         Private Sub OnGridDoubleClick(sender As Object, e As MouseEventArgs)
@@ -595,6 +611,15 @@ Namespace DevExpress.XtraGrid.Views.WinExplorer
             If RowCount = 0 Then Return
             Dim current = If(IsValidRowHandle(FocusedRowHandle), FocusedRowHandle, 0)
             Dim target = current
+            If e.KeyCode = Keys.A AndAlso e.Control AndAlso OptionsSelection.MultiSelect Then
+                BeginSelection()
+                For h = 0 To RowCount - 1
+                    SelectRow(h)
+                Next
+                EndSelection()
+                e.Handled = True
+                Return
+            End If
             Select Case e.KeyCode
                 Case Keys.Left : target = current - 1
                 Case Keys.Right : target = current + 1

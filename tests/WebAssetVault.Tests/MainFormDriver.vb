@@ -70,14 +70,6 @@ Friend Module MainFormDriver
         Throw New InvalidOperationException("no tile for row " & rowHandle)
     End Sub
 
-    Friend Sub SelectAll(form As MainForm)
-        form.wevAssets.BeginSelection()
-        For handle = 0 To Displayed(form).Count() - 1
-            form.wevAssets.SelectRow(handle)
-        Next
-        form.wevAssets.EndSelection()
-    End Sub
-
     ''' <summary>Drops files on a control as the shell does, with the given key state (4 Shift, 8 Ctrl).</summary>
     Friend Sub DropOn(target As Control, data As IDataObject, keyState As Integer, Optional clientPoint As Point = Nothing)
         Dim screen = target.PointToScreen(clientPoint)
