@@ -127,7 +127,8 @@ Namespace Services
             For Each directoryPath In rows.Select(Function(r) r.DirectoryPath).Distinct(StringComparer.OrdinalIgnoreCase)
                 If Not Directory.Exists(directoryPath) Then Continue For
                 For Each entry In Directory.EnumerateFileSystemEntries(directoryPath)
-                    If Not batchPaths.Contains(LibraryStorageService.NormalizePathKey(entry)) Then taken.Add(LibraryStorageService.NormalizePathKey(entry))
+                    Dim key = LibraryStorageService.NormalizePathKey(entry)
+                    If Not batchPaths.Contains(key) Then taken.Add(key)
                 Next
             Next
             For Each row In rows.Where(Function(r) r.Status = RenameItemStatus.Unchanged)
