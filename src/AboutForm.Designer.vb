@@ -119,7 +119,7 @@ Partial Class AboutForm
         Me.lblDescription.Appearance.ForeColor = System.Drawing.Color.FromArgb(30, 41, 59)
         Me.lblDescription.Appearance.Options.UseForeColor = True
         Me.lblDescription.Appearance.Options.UseTextOptions = True
-        Me.lblDescription.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.NoWrap
+        Me.lblDescription.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.Wrap
         Me.lblDescription.AutoSizeMode = DevExpress.XtraEditors.LabelAutoSizeMode.None
         Me.lblDescription.Location = New System.Drawing.Point(16, 14)
         Me.lblDescription.Name = "lblDescription"

@@ -581,6 +581,18 @@ Namespace DevExpress.XtraEditors
                 AutoEllipsis = (Appearance.TextOptions.Trimming = Trimming.EllipsisCharacter)
             End If
         End Sub
+
+        ' A fixed-size label that may not wrap draws its text on one line, cut off at its edges.
+        Protected Overrides Sub OnPaint(e As PaintEventArgs)
+            If AutoSize OrElse Not Appearance.Options.UseTextOptions OrElse Appearance.TextOptions.WordWrap <> WordWrap.NoWrap Then
+                MyBase.OnPaint(e)
+                Return
+            End If
+            Dim flags = TextFormatFlags.SingleLine Or TextFormatFlags.VerticalCenter Or TextFormatFlags.NoPrefix
+            If Appearance.TextOptions.HAlignment = HorzAlignment.Center Then flags = flags Or TextFormatFlags.HorizontalCenter
+            If Appearance.TextOptions.HAlignment = HorzAlignment.Far Then flags = flags Or TextFormatFlags.Right
+            TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, If(Enabled, ForeColor, SystemColors.GrayText), flags)
+        End Sub
     End Class
 
     Public Class SimpleButton

@@ -166,14 +166,22 @@ Public Class MainFormFileJobTests
     <Fact>
     Public Sub Job24_AboutShowsTheVersion()
         Dim version As String = Nothing
+        Dim inkedRows As Integer = 0
         _env.Use(Sub(form)
                 Ui.WhenModal(Sub(about)
                                  version = Named(Of Label)(about, "lblVersion").Text
+                                 ' The long description must wrap: its ink spans more than one line's height.
+                                 Dim description = Named(Of Label)(about, "lblDescription")
+                                 Using shot As New Bitmap(description.Width, description.Height)
+                                     description.DrawToBitmap(shot, New Rectangle(Point.Empty, shot.Size))
+                                     inkedRows = Enumerable.Range(0, shot.Height).Count(Function(y) Enumerable.Range(0, shot.Width).Any(Function(x) shot.GetPixel(x, y).GetBrightness() < 0.4F))
+                                 End Using
                                  Named(Of Button)(about, "btnClose").PerformClick()
                              End Sub)
                 Ui.Click(form, form.bbiAbout)
             End Sub)
         Assert.StartsWith("バージョン ", version)
+        Assert.True(inkedRows > 2 * SystemFonts.DefaultFont.Height, "rows with ink: " & inkedRows)
     End Sub
 
     <Fact>
