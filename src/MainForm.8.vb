@@ -96,6 +96,7 @@ Partial Public Class MainForm
         If targets Is Nothing OrElse targets.Count = 0 Then Return
 
         tmrThumbUiFlush.Start()
+        _runningThumbnailPasses += 1
         Dim total = targets.Count
         Dim processed = 0
 
@@ -160,10 +161,14 @@ Partial Public Class MainForm
         Catch ex As OperationCanceledException
         Finally
             ' The final flush picks up items queued after the timer's last tick. It also runs on
-            ' cancellation.
+            ' cancellation. A cancelled pass that ends while a newer one runs leaves the timer and
+            ' the progress to that pass.
             FlushDirtyThumbnailRows()
-            tmrThumbUiFlush.Stop()
-            ShowThumbnailLoadCompleted()
+            _runningThumbnailPasses -= 1
+            If _runningThumbnailPasses = 0 Then
+                tmrThumbUiFlush.Stop()
+                ShowThumbnailLoadCompleted()
+            End If
         End Try
     End Function
 

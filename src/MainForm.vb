@@ -101,6 +101,8 @@ Partial Public Class MainForm
     ''' </summary>
     Private ReadOnly _thumbnailConcurrencyGate As New SemaphoreSlim(Environment.ProcessorCount, Environment.ProcessorCount)
     Private ReadOnly _thumbnailUiFlushLock As New Object()
+    ''' <summary>Thumbnail passes still running; only the last one to end stops the flush timer.</summary>
+    Private _runningThumbnailPasses As Integer
     Private _sharedLoadingPlaceholder As Bitmap
     Private _sharedErrorPlaceholder As Bitmap
     ''' <summary>
