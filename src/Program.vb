@@ -121,7 +121,7 @@ Public NotInheritable Class Program
         ''' through to the base ResX strings.
         ''' </summary>
         Private Shared ReadOnly Texts As Dictionary(Of DialogsStringId, String) = New Dictionary(Of DialogsStringId, String)() From {
-            {DialogsStringId.AllFilesFilter, "ファイル名:"},
+            {DialogsStringId.AllFilesFilter, "すべてのファイル"},
             {DialogsStringId.DefaultDirNameSaveStr, "新しいフォルダー"},
             {DialogsStringId.DefaultDirNameStr, "新しいフォルダー"},
             {DialogsStringId.DescriptionSaveStr, "新しいフォルダーの作成"},
