@@ -252,6 +252,7 @@ Partial Public Class SettingsDialog
         btnOk.Enabled = False
         btnCancel.Enabled = False
         lblCacheInfo.Text = "キャッシュを削除しています..."
+        Dim clearFailed As Boolean = False
 
         Try
             Dim deletedCount As Integer = Await _thumbnailService.ClearDiskCacheAsync()
@@ -268,6 +269,7 @@ Partial Public Class SettingsDialog
                                 MessageBoxButtons.OK,
                                 MessageBoxIcon.Information)
         Catch ex As Exception
+            clearFailed = True
             XtraMessageBox.Show(Me,
                                 "キャッシュの削除に失敗しました。" _
                                 & Environment.NewLine _
@@ -281,12 +283,15 @@ Partial Public Class SettingsDialog
             If Not IsDisposed Then
                 ' RefreshCacheInfoAsync ran while _isClearingCache was still True and left the
                 ' button disabled. It is enabled here from the refreshed file count. If clearing
-                ' failed, the count from before the attempt is used.
+                ' failed, the count from before the attempt is used until the refresh below.
                 btnClearCache.Enabled = _lastCacheFileCount > 0
                 btnOk.Enabled = True
                 btnCancel.Enabled = True
             End If
         End Try
+
+        ' A failed clear may have deleted part of the cache, and the label still says it is deleting.
+        If clearFailed AndAlso Not IsDisposed Then Await RefreshCacheInfoAsync()
     End Sub
 
     ''' <summary>
