@@ -146,23 +146,29 @@ Namespace Services
                         ' その場合に GDI+ 内部でフルサイズデコード後縮小するため効果がない。
                         ' ここで明示的に制御済みの Graphics API を用いる。
                         Dim scaledBmp As New Bitmap(targetW, targetH, PixelFormat.Format32bppArgb)
-                        Using g As Graphics = Graphics.FromImage(scaledBmp)
-                            ' Starting from transparent keeps PNG and GIF transparency in the
-                            ' 32bpp ARGB result.
-                            g.Clear(Color.Transparent)
-                            g.CompositingQuality = CompositingQuality.HighQuality
-                            g.InterpolationMode = InterpolationMode.HighQualityBicubic
-                            g.SmoothingMode = SmoothingMode.HighQuality
-                            g.PixelOffsetMode = PixelOffsetMode.HighQuality
+                        ' A failed draw disposes the new bitmap before the error goes on to the fallback decoder.
+                        Try
+                            Using g As Graphics = Graphics.FromImage(scaledBmp)
+                                ' Starting from transparent keeps PNG and GIF transparency in the
+                                ' 32bpp ARGB result.
+                                g.Clear(Color.Transparent)
+                                g.CompositingQuality = CompositingQuality.HighQuality
+                                g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                                g.SmoothingMode = SmoothingMode.HighQuality
+                                g.PixelOffsetMode = PixelOffsetMode.HighQuality
 
-                            ' 縁のタイリング回避
-                            Using attr As New ImageAttributes()
-                                ' Mirroring edge pixels stops bicubic sampling from blending the
-                                ' border with empty space and leaving a faint edge.
-                                attr.SetWrapMode(WrapMode.TileFlipXY)
-                                g.DrawImage(fullImage, New Rectangle(0, 0, targetW, targetH), 0, 0, srcW, srcH, GraphicsUnit.Pixel, attr)
+                                ' 縁のタイリング回避
+                                Using attr As New ImageAttributes()
+                                    ' Mirroring edge pixels stops bicubic sampling from blending the
+                                    ' border with empty space and leaving a faint edge.
+                                    attr.SetWrapMode(WrapMode.TileFlipXY)
+                                    g.DrawImage(fullImage, New Rectangle(0, 0, targetW, targetH), 0, 0, srcW, srcH, GraphicsUnit.Pixel, attr)
+                                End Using
                             End Using
-                        End Using
+                        Catch
+                            scaledBmp.Dispose()
+                            Throw
+                        End Try
 
                         ' scaledBmp is a separate bitmap, so it stays valid after fullImage and
                         ' the stream are disposed; the caller owns it.
