@@ -86,6 +86,8 @@ Public Class FileTransferService
                                     End If
                                 End If
                             Next
+                            ' Picks up a cancellation that the last folder's scan swallowed.
+                            cancellationToken.ThrowIfCancellationRequested()
 
                             ' ─────────────────────────────────────────────────────────────────
                             ' 取り込み（D&D / ファイル・フォルダ選択）
