@@ -170,7 +170,7 @@ Public Class MainFormFileJobTests
         _env.Use(Sub(form)
                 Ui.WhenModal(Sub(about)
                                  version = Named(Of Label)(about, "lblVersion").Text
-                                 ' The long description must wrap: its ink spans more than one line's height.
+                                 ' The long description must wrap: its ink spans more than two lines' height.
                                  Dim description = Named(Of Label)(about, "lblDescription")
                                  Using shot As New Bitmap(description.Width, description.Height)
                                      description.DrawToBitmap(shot, New Rectangle(Point.Empty, shot.Size))
