@@ -50,7 +50,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-#Region "第3章: Inspectorの更新とプレビューパイプライン"
+#Region "Inspectorの更新とプレビューパイプライン"
 
     Private Sub picPreview_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles picPreview.MouseDown
         If e.Button = MouseButtons.Right AndAlso _currentSelectedAsset IsNot Nothing Then
@@ -289,7 +289,7 @@ Partial Public Class MainForm
 
 #End Region
 
-#Region "第4章: Inspectorのデータ連携とオートセーブ"
+#Region "Inspectorのデータ連携とオートセーブ"
 
     Private Sub bbiInspectorFavorite_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiInspectorFavorite.ItemClick
         If _currentSelectedAsset IsNot Nothing Then
@@ -502,7 +502,7 @@ Partial Public Class MainForm
 
 #End Region
 
-#Region "第5章: メニューイベント制御とコマンド配線"
+#Region "メニューイベント制御とコマンド配線"
 
     Private Sub bsiMenuFile_Popup(sender As Object, e As EventArgs) Handles bsiMenuFile.Popup
         SyncAssetCommandStates()
