@@ -523,7 +523,7 @@ Partial Public Class MainForm
                 ' own start. All probes start together, so the whole loop waits about 3 s in
                 ' total, not 3 s per library. Example: a probe already running for 1200 ms
                 ' gets 1800 ms; one past 3000 ms gets 0 and is checked without blocking.
-                Dim timeoutMs As Integer = CInt(Math.Max(0&, 3000& - probe.Elapsed.ElapsedMilliseconds))
+                Dim timeoutMs As Integer = CInt(Math.Max(0&, LibraryRootProbeTimeoutMs - probe.Elapsed.ElapsedMilliseconds))
                 Dim completed As Boolean
                 Dim isAccessible As Boolean
                 Try
