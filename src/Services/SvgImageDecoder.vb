@@ -190,10 +190,10 @@ Namespace Services
             If Not allowUpscale AndAlso w <= m AndAlso h <= m Then
                 Return New Size(w, h)
             End If
-            Dim scale As Double = Math.Min(CDbl(m) / CDbl(w), CDbl(m) / CDbl(h))
+            Dim scale As Double = Math.Min(m / w, m / h)
             Return New Size(
-                Math.Max(1, CInt(CDbl(w) * scale)),
-                Math.Max(1, CInt(CDbl(h) * scale)))
+                Math.Max(1, CInt(w * scale)),
+                Math.Max(1, CInt(h * scale)))
         End Function
 
         Friend Shared Function EnsureArgb32Copy(source As Image) As Bitmap
