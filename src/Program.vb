@@ -211,8 +211,8 @@ Public NotInheritable Class Program
         DevExpress.XtraEditors.WindowsFormsSettings.DefaultFont = New Drawing.Font("Yu Gothic UI", 9.5!, Drawing.FontStyle.Regular, Drawing.GraphicsUnit.Point)
         DevExpress.Dialogs.Core.Localization.DialogsLocalizer.Active = New JapaneseDialogsLocalizer()
         ' Using disposes the form after Run returns, that is, after the main window closes.
-        Using mainSupportWindow As New MainForm()
-            Application.Run(mainSupportWindow)
+        Using mainWindow As New MainForm()
+            Application.Run(mainWindow)
         End Using
     End Sub
 End Class
