@@ -218,8 +218,8 @@ Partial Public Class MainForm
         ' 形式バッジ描画 (右上)
         If Not String.IsNullOrEmpty(item.FormatLabel) Then
             Dim formatBg As Color = GetFormatBadgeColor(item.FormatLabel)
-            Using bgFont As New Font("Yu Gothic UI", 7.5F, FontStyle.Bold)
-                Dim textSize As SizeF = e.Graphics.MeasureString(item.FormatLabel, bgFont)
+            Using badgeFont As New Font("Yu Gothic UI", 7.5F, FontStyle.Bold)
+                Dim textSize As SizeF = e.Graphics.MeasureString(item.FormatLabel, badgeFont)
                 ' The badge is the text width plus 8px padding, 16px high, inset 4px from the
                 ' top-right corner.
                 Dim badgeWidth As Integer = CInt(Math.Ceiling(textSize.Width)) + 8
@@ -234,7 +234,7 @@ Partial Public Class MainForm
                         .LineAlignment = StringAlignment.Center
                     }
                     Using textFormat
-                        e.Graphics.DrawString(item.FormatLabel, bgFont, textBrush, badgeRect, textFormat)
+                        e.Graphics.DrawString(item.FormatLabel, badgeFont, textBrush, badgeRect, textFormat)
                     End Using
                 End Using
             End Using
