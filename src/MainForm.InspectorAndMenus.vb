@@ -222,15 +222,15 @@ Partial Public Class MainForm
     Private Shared Sub DrawCheckerboardBackground(g As System.Drawing.Graphics, targetWidth As Integer, targetHeight As Integer, tileSize As Integer)
         ' One 2x2-tile cell, white with two grey squares, is repeated by the texture brush across
         ' the whole target.
-        Using composite As New System.Drawing.Bitmap(tileSize * 2, tileSize * 2, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-            Using cg As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(composite)
+        Using cell As New System.Drawing.Bitmap(tileSize * 2, tileSize * 2, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+            Using cg As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(cell)
                 cg.Clear(Color.White)
                 Using alt As New System.Drawing.SolidBrush(Color.FromArgb(226, 232, 240))
                     cg.FillRectangle(alt, tileSize, 0, tileSize, tileSize)
                     cg.FillRectangle(alt, 0, tileSize, tileSize, tileSize)
                 End Using
             End Using
-            Using texBrush As New System.Drawing.TextureBrush(composite, System.Drawing.Drawing2D.WrapMode.Tile)
+            Using texBrush As New System.Drawing.TextureBrush(cell, System.Drawing.Drawing2D.WrapMode.Tile)
                 g.FillRectangle(texBrush, 0, 0, targetWidth, targetHeight)
             End Using
         End Using
