@@ -112,14 +112,13 @@ Partial Public Class MainForm
                                          ' slot that was actually acquired.
                                          Await _thumbnailConcurrencyGate.WaitAsync(ct).ConfigureAwait(False)
                                          Try
-                                             Dim measured = ImageDimensions.Empty
                                              Dim result = Await _thumbnailService.GetThumbnailAsync(
                                                  target.FilePath,
                                                  target.FileSizeBytes,
                                                  target.LastWriteTimeUtc,
                                                  ct).ConfigureAwait(False)
                                              Dim thumb = If(result.Success, result.ImageData, Nothing)
-                                             measured = New ImageDimensions With {.Width = result.SourceWidth, .Height = result.SourceHeight}
+                                             Dim measured = New ImageDimensions With {.Width = result.SourceWidth, .Height = result.SourceHeight}
 
                                              ' A thumbnail that finishes after cancellation is
                                              ' discarded rather than written into a list that may
