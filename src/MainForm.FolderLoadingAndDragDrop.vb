@@ -206,8 +206,8 @@ Partial Public Class MainForm
 
         ' The shell reads Preferred DropEffect as a 4-byte DROPEFFECT value, where 2 means move
         ' and 1 means copy.
-        Dim moveMarker As Integer = If(dragMode = DropTransferMode.Move, 2, 1)
-        Dim preferredStream As New IO.MemoryStream(BitConverter.GetBytes(moveMarker))
+        Dim preferredDropEffect As Integer = If(dragMode = DropTransferMode.Move, 2, 1)
+        Dim preferredStream As New IO.MemoryStream(BitConverter.GetBytes(preferredDropEffect))
         data.SetData("Preferred DropEffect", preferredStream)
 
         Dim allowedEffects = If(dragMode = DropTransferMode.Move, DragDropEffects.Move Or DragDropEffects.Copy, DragDropEffects.Copy)
