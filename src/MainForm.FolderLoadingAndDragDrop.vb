@@ -98,7 +98,6 @@ Partial Public Class MainForm
         tmrThumbUiFlush.Start()
         _runningThumbnailPasses += 1
         Dim total = targets.Count
-        Dim processed = 0
 
         SetMainProgressVisible(True, "サムネイルを生成しています...", 0)
 
@@ -150,7 +149,6 @@ Partial Public Class MainForm
                                              SetStatusText("[サムネイル生成エラー] " & target.FileName & " : " & ex.Message)
                                          Finally
                                              _thumbnailConcurrencyGate.Release()
-                                             Threading.Interlocked.Increment(processed)
                                          End Try
                                      End Function, ct))
             Next
