@@ -146,10 +146,10 @@ Partial Public Class MainForm
             If favoritesSelected Then
                 ' Only top-level nodes are searched, so the Favorites node is refocused only when
                 ' it sits at the root.
-                For Each treRow As TreeListNode In treFolders.Nodes
-                    Dim candidate = TryCast(treRow.Tag, FolderTreeNode)
+                For Each rootNode As TreeListNode In treFolders.Nodes
+                    Dim candidate = TryCast(rootNode.Tag, FolderTreeNode)
                     If candidate IsNot Nothing AndAlso candidate.NodeKind = FolderNodeKind.Favorites Then
-                        treFolders.FocusedNode = treRow
+                        treFolders.FocusedNode = rootNode
                         Exit For
                     End If
                 Next
@@ -159,7 +159,7 @@ Partial Public Class MainForm
         RefreshTagDropdowns()
 
         ' If nothing is focused after the rebuild, the previously active node is reloaded instead.
-        Dim refreshedNode = TryCast(GetFocusedTreeNodeData(), FolderTreeNode)
+        Dim refreshedNode = GetFocusedTreeNodeData()
         If refreshedNode Is Nothing Then
             refreshedNode = _activeTreeNode
         End If
