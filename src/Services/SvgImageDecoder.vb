@@ -155,9 +155,9 @@ Namespace Services
         ''' </summary>
         Private Shared Function ResolveSvgPixelDimensions(doc As Svg.SvgDocument) As Size
             Try
-                Dim dim2 As SizeF = doc.GetDimensions()
-                If dim2.Width >= 1.0F AndAlso dim2.Height >= 1.0F AndAlso Not Single.IsNaN(dim2.Width) AndAlso Not Single.IsNaN(dim2.Height) Then
-                    Return New Size(Math.Max(1, CInt(dim2.Width)), Math.Max(1, CInt(dim2.Height)))
+                Dim declaredSize As SizeF = doc.GetDimensions()
+                If declaredSize.Width >= 1.0F AndAlso declaredSize.Height >= 1.0F AndAlso Not Single.IsNaN(declaredSize.Width) AndAlso Not Single.IsNaN(declaredSize.Height) Then
+                    Return New Size(Math.Max(1, CInt(declaredSize.Width)), Math.Max(1, CInt(declaredSize.Height)))
                 End If
             Catch
             End Try
