@@ -534,9 +534,9 @@ Public Class LibraryStorageService
             ' a value.
             loadedConfig.Libraries.RemoveAll(Function(item) item Is Nothing OrElse String.IsNullOrWhiteSpace(item.Path))
 
-            ' Files older than schema 6 drop their stored pane and window layout. The version is
-            ' raised only in memory and is written on the next save.
-            If loadedConfig.SchemaVersion < 6 Then
+            ' Files older than the current schema (6) drop their stored pane and window layout. The
+            ' version is raised only in memory and is written on the next save.
+            If loadedConfig.SchemaVersion < LibraryConfig.CurrentSchemaVersion Then
                 loadedConfig.LeftPaneWidth = 0
                 loadedConfig.RightPaneWidth = 0
                 loadedConfig.HasWindowLocation = False
@@ -545,7 +545,7 @@ Public Class LibraryStorageService
                 loadedConfig.WindowWidth = 0
                 loadedConfig.WindowHeight = 0
                 loadedConfig.IsMaximized = False
-                loadedConfig.SchemaVersion = 6
+                loadedConfig.SchemaVersion = LibraryConfig.CurrentSchemaVersion
             End If
 
             Return loadedConfig
